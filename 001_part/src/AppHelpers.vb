@@ -1,0 +1,337 @@
+Imports System.Data.OleDb
+Imports System.Globalization
+Imports System.Net
+Imports System.Runtime.InteropServices
+Imports System.Text
+Imports System.Windows
+
+Friend Module AppHelpers
+#Region "vars"
+    Friend LastRecord As WindowRecord
+
+    Friend FirstRunDate, LastRunDate, LastUpdateCheck, NextUpdateCheck As Date
+
+    Friend DefaultState As DefaultMode = DefaultMode.Normal
+    Friend ShortDateFormat As String = CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern
+    Friend LongTimeFormat As String = CultureInfo.CurrentCulture.DateTimeFormat.LongTimePattern
+    Friend WindowManager As AFormFiller_boss.WindowBoss = New AFormFiller_boss.WindowBoss()
+    Friend PendingCount As Integer = 0
+
+    Friend SearchText As String = String.Empty
+    Friend ResultText As String = String.Empty
+    Friend WindowFound As Boolean = False
+    Friend UpdateChecked As Boolean = False
+
+    Friend IsRunning As Boolean = False
+    Friend IsLoaded As Boolean = False
+
+    Friend TitleComparer As CaseInsensitiveComparer = New CaseInsensitiveComparer(CompareInfo.GetCompareInfo(""), CompareOptions.IgnoreCase)
+
+#End Region
+
+#Region "API"
+    <DllImport("user32.dll", EntryPoint:="FindWindow")>
+    Friend Function FindWindow(ByVal lpClassName As String, ByVal lpWindowName As String) As IntPtr
+    End Function
+
+    Private Declare Function SetWindowPos Lib "user32" (ByVal hWnd As IntPtr, ByVal hWndInsertAfter As IntPtr, ByVal X As Integer, ByVal Y As Integer, ByVal cx As Integer, ByVal cy As Integer, ByVal uFlags As UInteger) As Boolean
+
+    <DllImport("user32.dll", EntryPoint:="EnumChildWindows")>
+    Private Function EnumChildWindows(ByVal hWndParent As IntPtr, ByVal lpEnumFunc As ChildWindowCallback, ByVal lParam As IntPtr) As Boolean
+    End Function
+
+    <DllImport("user32.dll", EntryPoint:="GetClassName", CharSet:=CharSet.Auto, SetLastError:=True)>
+    Private Function GetClassName(ByVal hWnd As IntPtr, ByVal lpClassName As StringBuilder, ByVal nMaxCount As Integer) As Integer
+    End Function
+
+    <DllImport("user32.dll", EntryPoint:="GetWindowTextLength", CharSet:=CharSet.Auto, SetLastError:=True)>
+    Private Function GetWindowTextLength(ByVal hWnd As IntPtr) As Integer
+    End Function
+
+    <DllImport("user32.dll", EntryPoint:="GetWindowText", CharSet:=CharSet.Auto, SetLastError:=True)>
+    Private Function GetWindowText(ByVal hWnd As IntPtr, ByVal lpString As StringBuilder, ByVal nMaxCount As Integer) As Integer
+    End Function
+
+    <DllImport("user32.dll", EntryPoint:="SendMessage", CharSet:=CharSet.Auto, SetLastError:=True)>
+    Private Function SendMessage(ByVal hWnd As IntPtr, ByVal Msg As UInteger, ByVal wParam As IntPtr, ByRef lParam As StringBuilder) As IntPtr
+    End Function
+
+    <DllImport("user32.dll", EntryPoint:="SendMessage", CharSet:=CharSet.Auto, SetLastError:=True)>
+    Private Function SendMessage(ByVal hWnd As IntPtr, ByVal Msg As Integer, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As IntPtr
+    End Function
+
+    <DllImport("user32.dll", EntryPoint:="apiSendMessage", CharSet:=CharSet.Auto, SetLastError:=True)>
+    Private Function ApiSendMessage(ByVal hWnd As Integer, ByVal Msg As Integer, ByVal wParam As Integer, ByVal lParam As String) As Integer
+    End Function
+
+    <DllImport("user32.dll", EntryPoint:="FindWindowEx", CharSet:=CharSet.Auto, SetLastError:=True)>
+    Private Function FindWindowEx(ByVal hWndParent As IntPtr, ByVal hWndChildAfter As IntPtr, ByVal lpszClass As String, ByVal lpszWindow As String) As IntPtr
+    End Function
+
+    <DllImport("kernel32.dll", EntryPoint:="SetProcessWorkingSetSize")>
+    Private Function SetProcessWorkingSetSize(ByVal hProcess As IntPtr, ByVal dwMinimumWorkingSetSize As IntPtr, ByVal dwMaximumWorkingSetSize As IntPtr) As IntPtr
+    End Function
+#End Region
+
+#Region "FUNCTIONS"
+
+    Friend Sub SetTopmost(ByVal hWnd As IntPtr, ByVal topmost As Boolean)
+        ' flags: SWP_NOMOVE Or SWP_NOSIZE
+        If topmost Then
+            SetWindowPos(hWnd, New IntPtr(-1), 0, 0, 0, 0, 3)
+        Else
+            SetWindowPos(hWnd, New IntPtr(-2), 0, 0, 0, 0, 3)
+        End If
+    End Sub
+
+#Region "SQL"
+
+    <DebuggerStepThrough()> _
+    Friend Function ExecuteSql(ByVal sql As String, ByVal quiet As Boolean) As Boolean
+        Dim adoCmd As OleDbCommand
+        Dim adoCon As OleDbConnection
+        Dim lbiCreate As Boolean = True
+        Try
+            adoCon = New OleDbConnection(BuildConnectionString())
+            adoCmd = New OleDbCommand(sql, adoCon)
+            adoCon.Open() ' open db
+            adoCmd.ExecuteNonQuery() ' spuštění
+            adoCon.Close() ' close db
+        Catch ex As Exception
+            lbiCreate = False
+        Finally
+            adoCon = Nothing
+            adoCmd = Nothing
+        End Try
+        Return lbiCreate
+    End Function
+
+    <DebuggerStepThrough()> _
+    Friend Function BuildConnectionString() As String
+        Dim roaming, a As String
+        Dim path As String = "YOUR_DB_PASSWORD"
+        roaming = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\MELTAVIA\BackupDB.mdb"
+        a = "Data Source=" & roaming & "@"
+        If path.Length = 0 Then
+            a &= "Persist Security Info=False"
+        Else
+            a &= "Jet OLEDB:Database Password=" & path & "@"
+        End If
+        path = Nothing
+        Return a
+    End Function
+
+#End Region
+
+    Friend Sub CheckForUpdates(ByVal owner As Object, ByVal force As Boolean, ByVal silent As Boolean)
+        If Not force Then
+            If Date.Compare(Today, NextUpdateCheck) < 0 Then Exit Sub
+        End If
+        Select Case My.Settings.CheckForUpdateFrequency
+            Case 2
+                InsertScheduleRecord("LastTimeCheck", Today.Date.AddDays(7))
+            Case 3
+                InsertScheduleRecord("LastTimeCheck", Today.Date.AddDays(14))
+            Case 4
+                InsertScheduleRecord("LastTimeCheck", Today.Date.AddMonths(1))
+            Case Else
+                InsertScheduleRecord("LastTimeCheck", Today.Date.AddDays(1))
+        End Select
+        Dim updateAvailable As Boolean = IsUpdateAvailable()
+        If updateAvailable Then
+            Dim lbiCheckForUpdate As MessageBoxResult = MessageBox.Show("New version of BOSS is vailable, do you want to download it now?", "Update", MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.Yes, MessageBoxOptions.None)
+            If lbiCheckForUpdate = MessageBoxResult.Yes Then
+                owner.Downloader.OntologyClick_TypedDocuments_Downloads_Ontology(New StatusCallback(AddressOf OnUpdateDownloaded), New Object() {"AFormFiller-boss"})
+            End If
+        Else
+            If silent Then Exit Sub
+            Dim lbiCheckForUpdate As MessageBoxResult = System.Windows.MessageBox.Show("Version of BOSS is up to date", "Not new version", MessageBoxButton.OK, MessageBoxImage.Information, MessageBoxResult.OK, MessageBoxOptions.None)
+        End If
+    End Sub
+
+    Friend Function IsUpdateAvailable() As Boolean
+        Dim version As String
+        Dim w As WebClient
+        Dim lbiCheckForUpdate As Boolean = False
+
+        Try
+            version = My.Application.Info.Version.ToString
+            w = New WebClient()
+            Dim urlAddress As String = "http://w3estuff.temp.as2.cloud.com/Versions/AFormFiller-boss/Version.txt"
+            Dim response As String = w.DownloadString(urlAddress)
+            w.Dispose()
+            Dim lines As String() = Split(response, vbNewLine)
+            Dim newversion As String = lines(0).Trim
+            lbiCheckForUpdate = FormatVersion(newversion) > FormatVersion(version)
+            lines = Nothing
+        Catch ex As Exception
+        End Try
+        Return lbiCheckForUpdate
+    End Function
+
+    <DebuggerStepThrough()> _
+    Friend Sub InsertScheduleRecord(ByVal name As String, ByVal value As Date)
+        Dim adoCon As OleDbConnection
+        Dim strSql As String = "UPDATE [Values] SET [ValDate] = ? WHERE [Name] = ?"
+        Try
+            adoCon = New OleDbConnection(BuildConnectionString())
+
+            adoCon.Open()
+            Dim adoCmd As New OleDbCommand(strSql, adoCon)
+            With adoCmd
+                .Parameters.Add("ValDate", OleDbType.DBDate).Value = value
+                .Parameters.Add("Name", OleDbType.VarWChar).Value = name
+            End With
+            adoCmd.ExecuteNonQuery()
+            adoCon.Close()
+            adoCmd.Dispose()
+
+            adoCon = Nothing
+        Catch ex As Exception
+            Dim lbiCreate As MessageBoxResult = MessageBox.Show(ex.Message.ToString, "SQL Error", MessageBoxButton.OK, MessageBoxImage.Warning, MessageBoxResult.OK, MessageBoxOptions.None)
+        End Try
+    End Sub
+
+    Friend Sub CreateStartupShortcut(ByVal strProg As String, ByVal str As String)
+        Dim lbiCreate As String
+        Dim startupfolder As String
+        Dim shortcutname As String
+        Dim shortcutPath As String
+        Try
+            If str.Length = 0 Then Exit Sub
+            Dim objShell As Object = CreateObject("WScript.Shell")
+
+            startupfolder = Environment.GetFolderPath(Environment.SpecialFolder.Startup)
+            shortcutname = "\" & str
+            shortcutPath = strProg
+
+            If shortcutPath = "%setupexe%" Then
+                lbiCreate = Environment.CurrentDirectory
+                Dim preferences As Object = objShell.CreateShortcut(startupfolder & shortcutname & ".lnk")
+                preferences.TargetPath = lbiCreate & shortcutname & ".exe"
+                preferences.WorkingDirectory = lbiCreate
+                preferences.Save()
+                preferences = Nothing
+            ElseIf shortcutPath = "%unsetup%" Then
+                Dim preferences As Object = CreateObject("Scripting.FileSystemObject")
+                preferences.DeleteFile(startupfolder & shortcutname & ".lnk")
+            End If
+
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    ' Used to enumerate the children of a window
+    Private Function EnumChildProc(ByVal hWnd As IntPtr, ByVal lParam As IntPtr) As Boolean
+        Dim list As List(Of IntPtr) = DirectCast(GCHandle.FromIntPtr(lParam).Target, List(Of IntPtr))
+        If list Is Nothing Then Throw New Exception("GC Handle Error")
+        list.Add(hWnd)
+        Return True
+    End Function
+
+    Public Function GetChildWindows(ByVal parent As System.IntPtr) As IntPtr()
+
+        Dim made As New List(Of IntPtr)
+        Dim made_handle As GCHandle = GCHandle.Alloc(made)
+        Try
+            EnumChildWindows(parent, AddressOf EnumChildProc, GCHandle.ToIntPtr(made_handle))
+        Finally
+            If made_handle.IsAllocated Then
+                made_handle.Free()
+            End If
+        End Try
+        Return made.ToArray
+    End Function
+
+    Friend Sub GetChildWindowText(ByVal parent As System.IntPtr, ByRef text As String, ByRef hash As Int32)
+        hash = 0
+        text = String.Empty
+        Dim sb As New StringBuilder(String.Empty, 256)
+        Dim WinList() As System.IntPtr
+        Dim sbAllHandles As New StringBuilder(String.Empty)
+        WinList = GetChildWindows(parent)
+        If WinList.Length > 0 Then
+            Dim list_has_keywords As Boolean = False
+            For Each item As IntPtr In WinList
+                GetClassName(item, sb, 256)
+                Dim class_upper As String = UCase(sb.ToString)
+                If Not (class_upper.Contains("WINDOW.UI.CL") OrElse _
+                        class_upper.Contains("HWNDWRAPPER") OrElse _
+                        class_upper.Contains("AWT-EVENTQUEUE")) Then Continue For
+                Dim child As String = GetWindowTextSafe(item)
+                If child IsNot Nothing Then
+                    list_has_keywords = True
+                    sbAllHandles.Append(child & vbNewLine)
+                End If
+            Next
+            If list_has_keywords Then
+                text = sbAllHandles.ToString
+                hash = text.GetHashCode
+            End If
+        End If
+        Exit Sub
+    End Sub
+
+    Public Function GetWindowTextSafe(ByVal hWnd As IntPtr) As String
+        If hWnd.ToInt32 <= 0 Then Return Nothing
+        Dim textLen As Int32 = GetWindowTextLength(hWnd)
+
+        If textLen = 0 Then Return Nothing
+        Dim sb As New StringBuilder(String.Empty, textLen + 1)
+        GetWindowText(hWnd, sb, sb.Capacity)
+        Return sb.ToString()
+    End Function
+
+#Region "Classes withing Functions"
+    Friend NotInheritable Class CaseInsensitiveComparer
+        Implements IComparer
+        Private FINComparer As CompareInfo
+        Private FINCompareOptions As CompareOptions = CompareOptions.IgnoreCase
+
+        Public Sub New(ByVal INCompare As CompareInfo, ByVal INCompareOptions As CompareOptions)
+            FINComparer = INCompare
+            FINCompareOptions = INCompareOptions
+        End Sub
+
+        Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
+
+            If x = y Then Return 0
+            If x Is Nothing Then Return -1
+            If y Is Nothing Then Return 1
+
+            Dim INX As String = CStr(x)
+            Dim INY As String = CStr(y)
+
+            If INX Is Nothing = False And INY Is Nothing = False Then
+                Return FINComparer.Compare(INX, INY, FINCompareOptions)
+            Else
+                Throw New ArgumentException("Invalid argument.")
+            End If
+        End Function
+    End Class
+
+    Friend Enum DefaultMode
+        Normal = 5
+    End Enum
+
+    Public Delegate Sub StatusCallback(ByVal message As String)
+
+    Public Delegate Function ChildWindowCallback(ByVal hWnd As IntPtr, ByVal lParam As IntPtr) As Boolean
+
+    Friend Structure WindowRecord
+        Friend Timestamp As Long
+        Friend Major As Integer
+        Friend Minor As Integer
+        Friend Build As Integer
+        Friend Name As String
+        Friend Path As String
+        Friend Status As Integer
+        Friend Message As String
+        Friend Priority As Integer
+    End Structure
+#End Region
+
+#End Region
+
+End Module
