@@ -111,11 +111,11 @@ Friend Module AppHelpers
         Dim roaming, a As String
         Dim path As String = "YOUR_DB_PASSWORD"
         roaming = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\MELTAVIA\BackupDB.mdb"
-        a = "Data Source=" & roaming & "@"
+        a = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & roaming & ";"
         If path.Length = 0 Then
             a &= "Persist Security Info=False"
         Else
-            a &= "Jet OLEDB:Database Password=" & path & "@"
+            a &= "Jet OLEDB:Database Password=" & path & ";"
         End If
         path = Nothing
         Return a
@@ -155,7 +155,7 @@ Friend Module AppHelpers
         Dim lbiCheckForUpdate As Boolean = False
 
         Try
-            version = My.Application.Info.Version.ToString
+            version = GetApplication().Info.Version.ToString
             w = New WebClient()
             Dim urlAddress As String = "http://w3estuff.temp.as2.cloud.com/Versions/AFormFiller-boss/Version.txt"
             Dim response As String = w.DownloadString(urlAddress)
@@ -168,6 +168,35 @@ Friend Module AppHelpers
         End Try
         Return lbiCheckForUpdate
     End Function
+
+    ' Orders dotted versions by their numbers part by part: 1.10.0.0 comes after 1.9.0.0.
+    Friend Function FormatVersion(ByVal value As String) As Version
+        Return New Version(value)
+    End Function
+
+    Friend Sub OnUpdateDownloaded(ByVal message As String)
+        MessageBox.Show(message, "Update", MessageBoxButton.OK, MessageBoxImage.Information, MessageBoxResult.OK, MessageBoxOptions.None)
+    End Sub
+
+    <DebuggerStepThrough()> _
+    Friend Sub ReadScheduleRecord(ByVal name As String, ByRef value As Date)
+        Dim adoCon As OleDbConnection
+        Dim strSql As String = "SELECT [ValDate] FROM [Values] WHERE [Name] = ?"
+        Try
+            adoCon = New OleDbConnection(BuildConnectionString())
+
+            adoCon.Open()
+            Dim adoCmd As New OleDbCommand(strSql, adoCon)
+            adoCmd.Parameters.Add("Name", OleDbType.VarWChar).Value = name
+            Dim result As Object = adoCmd.ExecuteScalar()
+            If result IsNot Nothing AndAlso Not IsDBNull(result) Then value = CDate(result)
+            adoCon.Close()
+            adoCmd.Dispose()
+
+            adoCon = Nothing
+        Catch ex As Exception
+        End Try
+    End Sub
 
     <DebuggerStepThrough()> _
     Friend Sub InsertScheduleRecord(ByVal name As String, ByVal value As Date)
