@@ -88,8 +88,8 @@ Friend Module AppHelpers
 
     <DebuggerStepThrough()> _
     Friend Function ExecuteSql(ByVal sql As String, ByVal quiet As Boolean) As Boolean
-        Dim adoCmd As OleDbCommand
-        Dim adoCon As OleDbConnection
+        Dim adoCmd As OleDbCommand = Nothing
+        Dim adoCon As OleDbConnection = Nothing
         Dim lbiCreate As Boolean = True
         Try
             adoCon = New OleDbConnection(BuildConnectionString())
@@ -100,6 +100,8 @@ Friend Module AppHelpers
         Catch ex As Exception
             lbiCreate = False
         Finally
+            If adoCmd IsNot Nothing Then adoCmd.Dispose()
+            If adoCon IsNot Nothing Then adoCon.Dispose()
             adoCon = Nothing
             adoCmd = Nothing
         End Try
@@ -137,7 +139,13 @@ Friend Module AppHelpers
             Case Else
                 InsertScheduleRecord("LastTimeCheck", Today.Date.AddDays(1))
         End Select
-        Dim updateAvailable As Boolean = IsUpdateAvailable()
+        Dim updateAvailable As Boolean
+        Try
+            updateAvailable = IsUpdateAvailable()
+        Catch ex As Exception
+            If Not silent Then MessageBox.Show("Could not check for a new version of BOSS: " & ex.Message, "Update", MessageBoxButton.OK, MessageBoxImage.Warning, MessageBoxResult.OK, MessageBoxOptions.None)
+            Exit Sub
+        End Try
         If updateAvailable Then
             Dim lbiCheckForUpdate As MessageBoxResult = MessageBox.Show("New version of BOSS is vailable, do you want to download it now?", "Update", MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.Yes, MessageBoxOptions.None)
             If lbiCheckForUpdate = MessageBoxResult.Yes Then
@@ -165,6 +173,7 @@ Friend Module AppHelpers
             lbiCheckForUpdate = FormatVersion(newversion) > FormatVersion(version)
             lines = Nothing
         Catch ex As Exception
+            Throw
         End Try
         Return lbiCheckForUpdate
     End Function
@@ -180,13 +189,14 @@ Friend Module AppHelpers
 
     <DebuggerStepThrough()> _
     Friend Sub ReadScheduleRecord(ByVal name As String, ByRef value As Date)
-        Dim adoCon As OleDbConnection
+        Dim adoCon As OleDbConnection = Nothing
+        Dim adoCmd As OleDbCommand = Nothing
         Dim strSql As String = "SELECT [ValDate] FROM [Values] WHERE [Name] = ?"
         Try
             adoCon = New OleDbConnection(BuildConnectionString())
 
             adoCon.Open()
-            Dim adoCmd As New OleDbCommand(strSql, adoCon)
+            adoCmd = New OleDbCommand(strSql, adoCon)
             adoCmd.Parameters.Add("Name", OleDbType.VarWChar).Value = name
             Dim result As Object = adoCmd.ExecuteScalar()
             If result IsNot Nothing AndAlso Not IsDBNull(result) Then value = CDate(result)
@@ -195,18 +205,22 @@ Friend Module AppHelpers
 
             adoCon = Nothing
         Catch ex As Exception
+        Finally
+            If adoCmd IsNot Nothing Then adoCmd.Dispose()
+            If adoCon IsNot Nothing Then adoCon.Dispose()
         End Try
     End Sub
 
     <DebuggerStepThrough()> _
     Friend Sub InsertScheduleRecord(ByVal name As String, ByVal value As Date)
-        Dim adoCon As OleDbConnection
+        Dim adoCon As OleDbConnection = Nothing
+        Dim adoCmd As OleDbCommand = Nothing
         Dim strSql As String = "UPDATE [Values] SET [ValDate] = ? WHERE [Name] = ?"
         Try
             adoCon = New OleDbConnection(BuildConnectionString())
 
             adoCon.Open()
-            Dim adoCmd As New OleDbCommand(strSql, adoCon)
+            adoCmd = New OleDbCommand(strSql, adoCon)
             With adoCmd
                 .Parameters.Add("ValDate", OleDbType.DBDate).Value = value
                 .Parameters.Add("Name", OleDbType.VarWChar).Value = name
@@ -218,6 +232,9 @@ Friend Module AppHelpers
             adoCon = Nothing
         Catch ex As Exception
             Dim lbiCreate As MessageBoxResult = MessageBox.Show(ex.Message.ToString, "SQL Error", MessageBoxButton.OK, MessageBoxImage.Warning, MessageBoxResult.OK, MessageBoxOptions.None)
+        Finally
+            If adoCmd IsNot Nothing Then adoCmd.Dispose()
+            If adoCon IsNot Nothing Then adoCon.Dispose()
         End Try
     End Sub
 
