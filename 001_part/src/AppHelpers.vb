@@ -200,10 +200,6 @@ Friend Module AppHelpers
             adoCmd.Parameters.Add("Name", OleDbType.VarWChar).Value = name
             Dim result As Object = adoCmd.ExecuteScalar()
             If result IsNot Nothing AndAlso Not IsDBNull(result) Then value = CDate(result)
-            adoCon.Close()
-            adoCmd.Dispose()
-
-            adoCon = Nothing
         Catch ex As Exception
         Finally
             If adoCmd IsNot Nothing Then adoCmd.Dispose()
