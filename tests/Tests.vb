@@ -1,14 +1,14 @@
 Public Class CryptographyTests
     <Fact>
     Public Sub EncryptThenDecryptGivesTheTextBack()
-        Dim secret As String = Cryptography2.StringCipher.Encrypt("Heslo čř 123")
+        Dim secret As String = Cryptography.StringCipher.Encrypt("Heslo čř 123")
         Assert.NotEqual("Heslo čř 123", secret)
-        Assert.Equal("Heslo čř 123", Cryptography2.StringCipher.Decrypt(secret))
+        Assert.Equal("Heslo čř 123", Cryptography.StringCipher.Decrypt(secret))
     End Sub
 
     <Fact>
     Public Sub DecryptOfTextNotMadeByEncryptIsEmpty()
-        Assert.Equal(String.Empty, Cryptography2.StringCipher.Decrypt("not a cipher text"))
+        Assert.Equal(String.Empty, Cryptography.StringCipher.Decrypt("not a cipher text"))
     End Sub
 End Class
 
@@ -33,9 +33,9 @@ End Class
 Public Class ResourceTests
     <Fact>
     Public Sub LooksUpTheIconStringAndBitmaps()
-        Assert.Equal(16, Resources2.GetAppIcon().Width)
-        Assert.Equal("AFormFiller-boss.chm", Resources2.GetString2())
-        Assert.Equal(16, Resources2.GetBitmapResource().Width)
-        Assert.Equal(16, Resources2.GetAltBitmapResource().Height)
+        Assert.Equal(16, Resources.GetAppIcon().Width)
+        Assert.Equal("AFormFiller-boss.chm", Resources.GetApplicationSettingsHelpFile())
+        Assert.Equal(16, Resources.GetBossApplicationIcon().Width)
+        Assert.Equal(16, Resources.GetBossIcon().Height)
     End Sub
 End Class

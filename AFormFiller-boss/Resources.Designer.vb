@@ -4,7 +4,7 @@
 <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "2.0.0.0"),  _
  Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
  Global.Microsoft.VisualBasic.HideModuleNameAttribute()>  _
-Friend Module Resources2
+Friend Module Resources
 
     Private resourceMan As Global.System.Resources.ResourceManager
 
@@ -16,7 +16,7 @@ Friend Module Resources2
     <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
     Friend Function GetResourceManager() As Global.System.Resources.ResourceManager
         If Object.ReferenceEquals(resourceMan, Nothing) Then
-            Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("AFormFiller_boss.Resources", GetType(Resources2).Assembly)
+            Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("AFormFiller_boss.Resources", GetType(Resources).Assembly)
             resourceMan = temp
         End If
         Return resourceMan
@@ -50,14 +50,14 @@ Friend Module Resources2
     '''<summary>
     '''  Looks up a localized string.
     '''</summary>
-    Friend Function GetString2() As String
+    Friend Function GetApplicationSettingsHelpFile() As String
         Return GetResourceManager().GetString("ApplicationSettingsHelpFile", resourceCulture)
     End Function
 
     '''<summary>
     '''  Looks up a localized resource of type System.Drawing.Bitmap.
     '''</summary>
-    Friend Function GetBitmapResource() As System.Drawing.Bitmap
+    Friend Function GetBossApplicationIcon() As System.Drawing.Bitmap
         Dim obj As Object = GetResourceManager().GetObject("boss_application_icon", resourceCulture)
         Return CType(obj,System.Drawing.Bitmap)
     End Function
@@ -65,7 +65,7 @@ Friend Module Resources2
     '''<summary>
     '''  Looks up a localized resource of type System.Drawing.Bitmap.
     '''</summary>
-    Friend Function GetAltBitmapResource() As System.Drawing.Bitmap
+    Friend Function GetBossIcon() As System.Drawing.Bitmap
         Dim obj As Object = GetResourceManager().GetObject("boss_icon", resourceCulture)
         Return CType(obj,System.Drawing.Bitmap)
     End Function

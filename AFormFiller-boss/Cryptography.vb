@@ -1,4 +1,4 @@
-Module Cryptography2
+Module Cryptography
     Public NotInheritable Class StringCipher
         Private Shared passPhrase As String = "PASSPHRASE_PLACEHOLDER"
         Private Shared saltValue As String = "SALT_VALUE_PLACEHOLDER"
