@@ -131,13 +131,13 @@ Friend Module AppHelpers
         End If
         Select Case My.Settings.CheckForUpdateFrequency
             Case 2
-                InsertScheduleRecord("LastTimeCheck", Today.Date.AddDays(7))
+                WriteScheduleRecord("LastTimeCheck", Today.Date.AddDays(7))
             Case 3
-                InsertScheduleRecord("LastTimeCheck", Today.Date.AddDays(14))
+                WriteScheduleRecord("LastTimeCheck", Today.Date.AddDays(14))
             Case 4
-                InsertScheduleRecord("LastTimeCheck", Today.Date.AddMonths(1))
+                WriteScheduleRecord("LastTimeCheck", Today.Date.AddMonths(1))
             Case Else
-                InsertScheduleRecord("LastTimeCheck", Today.Date.AddDays(1))
+                WriteScheduleRecord("LastTimeCheck", Today.Date.AddDays(1))
         End Select
         Dim updateAvailable As Boolean
         Try
@@ -149,7 +149,7 @@ Friend Module AppHelpers
         If updateAvailable Then
             Dim lbiCheckForUpdate As MessageBoxResult = MessageBox.Show("New version of BOSS is vailable, do you want to download it now?", "Update", MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.Yes, MessageBoxOptions.None)
             If lbiCheckForUpdate = MessageBoxResult.Yes Then
-                owner.Downloader.OntologyClick_TypedDocuments_Downloads_Ontology(New StatusCallback(AddressOf OnUpdateDownloaded), New Object() {"AFormFiller-boss"})
+                owner.Downloader.DownloadUpdate(New StatusCallback(AddressOf OnUpdateDownloaded), New Object() {"AFormFiller-boss"})
             End If
         Else
             If silent Then Exit Sub
@@ -170,7 +170,7 @@ Friend Module AppHelpers
             w.Dispose()
             Dim lines As String() = Split(response, vbNewLine)
             Dim newversion As String = lines(0).Trim
-            lbiCheckForUpdate = FormatVersion(newversion) > FormatVersion(version)
+            lbiCheckForUpdate = ParseVersion(newversion) > ParseVersion(version)
             lines = Nothing
         Catch ex As Exception
             Throw
@@ -178,8 +178,8 @@ Friend Module AppHelpers
         Return lbiCheckForUpdate
     End Function
 
-    ' Orders dotted versions by their numbers part by part: 1.10.0.0 comes after 1.9.0.0.
-    Friend Function FormatVersion(ByVal value As String) As Version
+    ' Reads a dotted version, so that versions compare by their numbers part by part: 1.10.0.0 comes after 1.9.0.0.
+    Friend Function ParseVersion(ByVal value As String) As Version
         Return New Version(value)
     End Function
 
@@ -208,7 +208,7 @@ Friend Module AppHelpers
     End Sub
 
     <DebuggerStepThrough()> _
-    Friend Sub InsertScheduleRecord(ByVal name As String, ByVal value As Date)
+    Friend Sub WriteScheduleRecord(ByVal name As String, ByVal value As Date)
         Dim adoCon As OleDbConnection = Nothing
         Dim adoCmd As OleDbCommand = Nothing
         Dim strSql As String = "UPDATE [Values] SET [ValDate] = ? WHERE [Name] = ?"

@@ -1,7 +1,7 @@
 Namespace AFormFiller_boss
     Friend Class Downloader
         ' Downloads <name>.exe of the product args(0) from the update server into the temp folder.
-        Public Sub OntologyClick_TypedDocuments_Downloads_Ontology(ByVal callback As StatusCallback, ByVal args As Object())
+        Public Sub DownloadUpdate(ByVal callback As StatusCallback, ByVal args As Object())
             Dim name As String = CStr(args(0))
             Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), name & ".exe")
             Try
