@@ -60,7 +60,7 @@ Friend Module AppHelpers
     Private Function SendMessage(ByVal hWnd As IntPtr, ByVal Msg As Integer, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As IntPtr
     End Function
 
-    <DllImport("user32.dll", EntryPoint:="apiSendMessage", CharSet:=CharSet.Auto, SetLastError:=True)>
+    <DllImport("user32.dll", EntryPoint:="SendMessage", CharSet:=CharSet.Auto, SetLastError:=True)>
     Private Function ApiSendMessage(ByVal hWnd As Integer, ByVal Msg As Integer, ByVal wParam As Integer, ByVal lParam As String) As Integer
     End Function
 
