@@ -90,7 +90,7 @@ Friend Module AppHelpers
     Friend Function ExecuteSql(ByVal sql As String, ByVal quiet As Boolean) As Boolean
         Dim adoCmd As OleDbCommand = Nothing
         Dim adoCon As OleDbConnection = Nothing
-        Dim lbiCreate As Boolean = True
+        Dim succeeded As Boolean = True
         Try
             adoCon = New OleDbConnection(BuildConnectionString())
             adoCmd = New OleDbCommand(sql, adoCon)
@@ -98,29 +98,29 @@ Friend Module AppHelpers
             adoCmd.ExecuteNonQuery() ' spuštění
             adoCon.Close() ' close db
         Catch ex As Exception
-            lbiCreate = False
+            succeeded = False
         Finally
             If adoCmd IsNot Nothing Then adoCmd.Dispose()
             If adoCon IsNot Nothing Then adoCon.Dispose()
             adoCon = Nothing
             adoCmd = Nothing
         End Try
-        Return lbiCreate
+        Return succeeded
     End Function
 
     <DebuggerStepThrough()> _
     Friend Function BuildConnectionString() As String
-        Dim roaming, a As String
-        Dim path As String = "YOUR_DB_PASSWORD"
-        roaming = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\MELTAVIA\BackupDB.mdb"
-        a = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & roaming & ";"
-        If path.Length = 0 Then
-            a &= "Persist Security Info=False"
+        Dim databaseFile, connectionString As String
+        Dim password As String = "YOUR_DB_PASSWORD"
+        databaseFile = Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData) & "\MELTAVIA\BackupDB.mdb"
+        connectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" & databaseFile & ";"
+        If password.Length = 0 Then
+            connectionString &= "Persist Security Info=False"
         Else
-            a &= "Jet OLEDB:Database Password=" & path & ";"
+            connectionString &= "Jet OLEDB:Database Password=" & password & ";"
         End If
-        path = Nothing
-        Return a
+        password = Nothing
+        Return connectionString
     End Function
 
 #End Region
@@ -147,20 +147,20 @@ Friend Module AppHelpers
             Exit Sub
         End Try
         If updateAvailable Then
-            Dim lbiCheckForUpdate As MessageBoxResult = MessageBox.Show("New version of BOSS is vailable, do you want to download it now?", "Update", MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.Yes, MessageBoxOptions.None)
-            If lbiCheckForUpdate = MessageBoxResult.Yes Then
+            Dim answer As MessageBoxResult = MessageBox.Show("New version of BOSS is vailable, do you want to download it now?", "Update", MessageBoxButton.YesNo, MessageBoxImage.Question, MessageBoxResult.Yes, MessageBoxOptions.None)
+            If answer = MessageBoxResult.Yes Then
                 owner.Downloader.DownloadUpdate(New StatusCallback(AddressOf OnUpdateDownloaded), New Object() {"AFormFiller-boss"})
             End If
         Else
             If silent Then Exit Sub
-            Dim lbiCheckForUpdate As MessageBoxResult = System.Windows.MessageBox.Show("Version of BOSS is up to date", "Not new version", MessageBoxButton.OK, MessageBoxImage.Information, MessageBoxResult.OK, MessageBoxOptions.None)
+            Dim answer As MessageBoxResult = System.Windows.MessageBox.Show("Version of BOSS is up to date", "Not new version", MessageBoxButton.OK, MessageBoxImage.Information, MessageBoxResult.OK, MessageBoxOptions.None)
         End If
     End Sub
 
     Friend Function IsUpdateAvailable() As Boolean
         Dim version As String
         Dim w As WebClient
-        Dim lbiCheckForUpdate As Boolean = False
+        Dim updateAvailable As Boolean = False
 
         Try
             version = GetApplication().Info.Version.ToString
@@ -170,12 +170,12 @@ Friend Module AppHelpers
             w.Dispose()
             Dim lines As String() = Split(response, vbNewLine)
             Dim newversion As String = lines(0).Trim
-            lbiCheckForUpdate = ParseVersion(newversion) > ParseVersion(version)
+            updateAvailable = ParseVersion(newversion) > ParseVersion(version)
             lines = Nothing
         Catch ex As Exception
             Throw
         End Try
-        Return lbiCheckForUpdate
+        Return updateAvailable
     End Function
 
     ' Reads a dotted version, so that versions compare by their numbers part by part: 1.10.0.0 comes after 1.9.0.0.
@@ -234,29 +234,29 @@ Friend Module AppHelpers
         End Try
     End Sub
 
-    Friend Sub CreateStartupShortcut(ByVal strProg As String, ByVal str As String)
-        Dim lbiCreate As String
+    Friend Sub CreateStartupShortcut(ByVal action As String, ByVal programName As String)
+        Dim workingDirectory As String
         Dim startupfolder As String
         Dim shortcutname As String
         Dim shortcutPath As String
         Try
-            If str.Length = 0 Then Exit Sub
+            If programName.Length = 0 Then Exit Sub
             Dim objShell As Object = CreateObject("WScript.Shell")
 
             startupfolder = Environment.GetFolderPath(Environment.SpecialFolder.Startup)
-            shortcutname = "\" & str
-            shortcutPath = strProg
+            shortcutname = "\" & programName
+            shortcutPath = action
 
             If shortcutPath = "%setupexe%" Then
-                lbiCreate = Environment.CurrentDirectory
-                Dim preferences As Object = objShell.CreateShortcut(startupfolder & shortcutname & ".lnk")
-                preferences.TargetPath = lbiCreate & shortcutname & ".exe"
-                preferences.WorkingDirectory = lbiCreate
-                preferences.Save()
-                preferences = Nothing
+                workingDirectory = Environment.CurrentDirectory
+                Dim shortcut As Object = objShell.CreateShortcut(startupfolder & shortcutname & ".lnk")
+                shortcut.TargetPath = workingDirectory & shortcutname & ".exe"
+                shortcut.WorkingDirectory = workingDirectory
+                shortcut.Save()
+                shortcut = Nothing
             ElseIf shortcutPath = "%unsetup%" Then
-                Dim preferences As Object = CreateObject("Scripting.FileSystemObject")
-                preferences.DeleteFile(startupfolder & shortcutname & ".lnk")
+                Dim fileSystem As Object = CreateObject("Scripting.FileSystemObject")
+                fileSystem.DeleteFile(startupfolder & shortcutname & ".lnk")
             End If
 
         Catch ex As Exception
@@ -274,16 +274,16 @@ Friend Module AppHelpers
 
     Public Function GetChildWindows(ByVal parent As System.IntPtr) As IntPtr()
 
-        Dim made As New List(Of IntPtr)
-        Dim made_handle As GCHandle = GCHandle.Alloc(made)
+        Dim children As New List(Of IntPtr)
+        Dim childrenHandle As GCHandle = GCHandle.Alloc(children)
         Try
-            EnumChildWindows(parent, AddressOf EnumChildProc, GCHandle.ToIntPtr(made_handle))
+            EnumChildWindows(parent, AddressOf EnumChildProc, GCHandle.ToIntPtr(childrenHandle))
         Finally
-            If made_handle.IsAllocated Then
-                made_handle.Free()
+            If childrenHandle.IsAllocated Then
+                childrenHandle.Free()
             End If
         End Try
-        Return made.ToArray
+        Return children.ToArray
     End Function
 
     Friend Sub GetChildWindowText(ByVal parent As System.IntPtr, ByRef text As String, ByRef hash As Int32)
@@ -291,10 +291,10 @@ Friend Module AppHelpers
         text = String.Empty
         Dim sb As New StringBuilder(String.Empty, 256)
         Dim WinList() As System.IntPtr
-        Dim sbAllHandles As New StringBuilder(String.Empty)
+        Dim sbAllTexts As New StringBuilder(String.Empty)
         WinList = GetChildWindows(parent)
         If WinList.Length > 0 Then
-            Dim list_has_keywords As Boolean = False
+            Dim foundText As Boolean = False
             For Each item As IntPtr In WinList
                 GetClassName(item, sb, 256)
                 Dim class_upper As String = UCase(sb.ToString)
@@ -303,12 +303,12 @@ Friend Module AppHelpers
                         class_upper.Contains("AWT-EVENTQUEUE")) Then Continue For
                 Dim child As String = GetWindowTextSafe(item)
                 If child IsNot Nothing Then
-                    list_has_keywords = True
-                    sbAllHandles.Append(child & vbNewLine)
+                    foundText = True
+                    sbAllTexts.Append(child & vbNewLine)
                 End If
             Next
-            If list_has_keywords Then
-                text = sbAllHandles.ToString
+            If foundText Then
+                text = sbAllTexts.ToString
                 hash = text.GetHashCode
             End If
         End If
@@ -328,12 +328,12 @@ Friend Module AppHelpers
 #Region "Classes withing Functions"
     Friend NotInheritable Class CaseInsensitiveComparer
         Implements IComparer
-        Private FINComparer As CompareInfo
-        Private FINCompareOptions As CompareOptions = CompareOptions.IgnoreCase
+        Private comparer As CompareInfo
+        Private options As CompareOptions = CompareOptions.IgnoreCase
 
-        Public Sub New(ByVal INCompare As CompareInfo, ByVal INCompareOptions As CompareOptions)
-            FINComparer = INCompare
-            FINCompareOptions = INCompareOptions
+        Public Sub New(ByVal compareInfo As CompareInfo, ByVal compareOptions As CompareOptions)
+            comparer = compareInfo
+            options = compareOptions
         End Sub
 
         Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
@@ -342,11 +342,11 @@ Friend Module AppHelpers
             If x Is Nothing Then Return -1
             If y Is Nothing Then Return 1
 
-            Dim INX As String = CStr(x)
-            Dim INY As String = CStr(y)
+            Dim xText As String = CStr(x)
+            Dim yText As String = CStr(y)
 
-            If INX Is Nothing = False And INY Is Nothing = False Then
-                Return FINComparer.Compare(INX, INY, FINCompareOptions)
+            If xText Is Nothing = False And yText Is Nothing = False Then
+                Return comparer.Compare(xText, yText, options)
             Else
                 Throw New ArgumentException("Invalid argument.")
             End If
