@@ -131,13 +131,13 @@ Friend Module AppHelpers
         End If
         Select Case My.Settings.CheckForUpdateFrequency
             Case 2
-                WriteScheduleRecord("LastTimeCheck", Today.Date.AddDays(7))
+                WriteScheduleRecord("LastTimeCheck", Today.AddDays(7))
             Case 3
-                WriteScheduleRecord("LastTimeCheck", Today.Date.AddDays(14))
+                WriteScheduleRecord("LastTimeCheck", Today.AddDays(14))
             Case 4
-                WriteScheduleRecord("LastTimeCheck", Today.Date.AddMonths(1))
+                WriteScheduleRecord("LastTimeCheck", Today.AddMonths(1))
             Case Else
-                WriteScheduleRecord("LastTimeCheck", Today.Date.AddDays(1))
+                WriteScheduleRecord("LastTimeCheck", Today.AddDays(1))
         End Select
         Dim updateAvailable As Boolean
         Try
@@ -153,7 +153,7 @@ Friend Module AppHelpers
             End If
         Else
             If silent Then Exit Sub
-            Dim answer As MessageBoxResult = System.Windows.MessageBox.Show("Version of BOSS is up to date", "Not new version", MessageBoxButton.OK, MessageBoxImage.Information, MessageBoxResult.OK, MessageBoxOptions.None)
+            MessageBox.Show("Version of BOSS is up to date", "Not new version", MessageBoxButton.OK, MessageBoxImage.Information, MessageBoxResult.OK, MessageBoxOptions.None)
         End If
     End Sub
 
@@ -162,19 +162,15 @@ Friend Module AppHelpers
         Dim w As WebClient
         Dim updateAvailable As Boolean = False
 
-        Try
-            version = GetApplication().Info.Version.ToString
-            w = New WebClient()
-            Dim urlAddress As String = "http://w3estuff.temp.as2.cloud.com/Versions/AFormFiller-boss/Version.txt"
-            Dim response As String = w.DownloadString(urlAddress)
-            w.Dispose()
-            Dim lines As String() = Split(response, vbNewLine)
-            Dim newversion As String = lines(0).Trim
-            updateAvailable = ParseVersion(newversion) > ParseVersion(version)
-            lines = Nothing
-        Catch ex As Exception
-            Throw
-        End Try
+        version = GetApplication().Info.Version.ToString
+        w = New WebClient()
+        Dim urlAddress As String = "http://w3estuff.temp.as2.cloud.com/Versions/AFormFiller-boss/Version.txt"
+        Dim response As String = w.DownloadString(urlAddress)
+        w.Dispose()
+        Dim lines As String() = Split(response, vbNewLine)
+        Dim newversion As String = lines(0).Trim
+        updateAvailable = ParseVersion(newversion) > ParseVersion(version)
+        lines = Nothing
         Return updateAvailable
     End Function
 
@@ -227,7 +223,7 @@ Friend Module AppHelpers
 
             adoCon = Nothing
         Catch ex As Exception
-            Dim lbiCreate As MessageBoxResult = MessageBox.Show(ex.Message.ToString, "SQL Error", MessageBoxButton.OK, MessageBoxImage.Warning, MessageBoxResult.OK, MessageBoxOptions.None)
+            MessageBox.Show(ex.Message, "SQL Error", MessageBoxButton.OK, MessageBoxImage.Warning, MessageBoxResult.OK, MessageBoxOptions.None)
         Finally
             If adoCmd IsNot Nothing Then adoCmd.Dispose()
             If adoCon IsNot Nothing Then adoCon.Dispose()
@@ -238,23 +234,21 @@ Friend Module AppHelpers
         Dim workingDirectory As String
         Dim startupfolder As String
         Dim shortcutname As String
-        Dim shortcutPath As String
         Try
             If programName.Length = 0 Then Exit Sub
             Dim objShell As Object = CreateObject("WScript.Shell")
 
             startupfolder = Environment.GetFolderPath(Environment.SpecialFolder.Startup)
             shortcutname = "\" & programName
-            shortcutPath = action
 
-            If shortcutPath = "%setupexe%" Then
+            If action = "%setupexe%" Then
                 workingDirectory = Environment.CurrentDirectory
                 Dim shortcut As Object = objShell.CreateShortcut(startupfolder & shortcutname & ".lnk")
                 shortcut.TargetPath = workingDirectory & shortcutname & ".exe"
                 shortcut.WorkingDirectory = workingDirectory
                 shortcut.Save()
                 shortcut = Nothing
-            ElseIf shortcutPath = "%unsetup%" Then
+            ElseIf action = "%unsetup%" Then
                 Dim fileSystem As Object = CreateObject("Scripting.FileSystemObject")
                 fileSystem.DeleteFile(startupfolder & shortcutname & ".lnk")
             End If
@@ -312,7 +306,6 @@ Friend Module AppHelpers
                 hash = text.GetHashCode
             End If
         End If
-        Exit Sub
     End Sub
 
     Public Function GetWindowTextSafe(ByVal hWnd As IntPtr) As String
@@ -325,7 +318,7 @@ Friend Module AppHelpers
         Return sb.ToString()
     End Function
 
-#Region "Classes withing Functions"
+#Region "Classes within Functions"
     Friend NotInheritable Class CaseInsensitiveComparer
         Implements IComparer
         Private comparer As CompareInfo
@@ -345,7 +338,7 @@ Friend Module AppHelpers
             Dim xText As String = CStr(x)
             Dim yText As String = CStr(y)
 
-            If xText Is Nothing = False And yText Is Nothing = False Then
+            If xText IsNot Nothing AndAlso yText IsNot Nothing Then
                 Return comparer.Compare(xText, yText, options)
             Else
                 Throw New ArgumentException("Invalid argument.")
