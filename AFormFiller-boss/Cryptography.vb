@@ -5,23 +5,20 @@ Module Cryptography
         Private Shared passwordIterations As Integer = 100
         Private Shared initVector As String = "INIT_VECTOR_16CH"
         Private Shared keySize As Integer = 256
-        Private Shared NullByte As String = "SALT_PLACEHOLDER"
+        Private Shared salt As String = "SALT_PLACEHOLDER"
 
         <DebuggerStepThrough()>
         Friend Shared Function Encrypt(ByVal valueToEncrypt As String) As String
             Dim Result As String = String.Empty
             Try
                 Dim InitVectorBytes() As Byte = System.Text.Encoding.ASCII.GetBytes(initVector)
-                Dim SaltValueBytes() As Byte = System.Text.Encoding.ASCII.GetBytes(NullByte)
+                Dim SaltValueBytes() As Byte = System.Text.Encoding.ASCII.GetBytes(salt)
 
                 Dim PlainTextBytes() As Byte = System.Text.Encoding.UTF8.GetBytes(valueToEncrypt)
                 Dim Password = New System.Security.Cryptography.Rfc2898DeriveBytes(passPhrase, SaltValueBytes, passwordIterations)
                 Dim KeyBytes() As Byte
-                Dim Keysize_ As Integer = 0
 
-                Keysize_ = keySize / 8
-
-                KeyBytes = Password.GetBytes(Keysize_)
+                KeyBytes = Password.GetBytes(keySize \ 8)
                 Dim SymmetricKey = New System.Security.Cryptography.RijndaelManaged()
                 SymmetricKey.Mode = System.Security.Cryptography.CipherMode.CBC
                 Dim Encryptor As System.Security.Cryptography.ICryptoTransform = SymmetricKey.CreateEncryptor(KeyBytes, InitVectorBytes)
@@ -36,9 +33,7 @@ Module Cryptography
                 MemoryStream_.Close()
                 CryptoStream_.Close()
 
-                Dim CipherText As String = Convert.ToBase64String(CipherTextBytes)
-
-                Result = CipherText
+                Result = Convert.ToBase64String(CipherTextBytes)
             Catch ex As Exception
                 Result = String.Empty
             End Try
@@ -54,16 +49,13 @@ Module Cryptography
             Try
 
                 Dim InitVectorBytes() As Byte = System.Text.Encoding.ASCII.GetBytes(initVector)
-                Dim SaltValueBytes() As Byte = System.Text.Encoding.ASCII.GetBytes(NullByte)
+                Dim SaltValueBytes() As Byte = System.Text.Encoding.ASCII.GetBytes(salt)
 
                 Dim CipherTextBytes() As Byte = System.Convert.FromBase64String(valueToDecrypt)
                 Dim KeyBytes() As Byte
                 Dim Password As System.Security.Cryptography.Rfc2898DeriveBytes = New System.Security.Cryptography.Rfc2898DeriveBytes(passPhrase, SaltValueBytes, passwordIterations)
-                Dim Keysize_ As Integer
 
-                Keysize_ = keySize / 8
-
-                KeyBytes = Password.GetBytes(Keysize_)
+                KeyBytes = Password.GetBytes(keySize \ 8)
                 Dim SymmetricKey = New System.Security.Cryptography.RijndaelManaged()
                 SymmetricKey.Mode = System.Security.Cryptography.CipherMode.CBC
                 Dim Decryptor As System.Security.Cryptography.ICryptoTransform = SymmetricKey.CreateDecryptor(KeyBytes, InitVectorBytes)
@@ -74,9 +66,7 @@ Module Cryptography
                 MemoryStream_.Close()
                 CryptoStream_.Close()
 
-                Dim PlainText As String = System.Text.Encoding.UTF8.GetString(PlainTextBytes, 0, ByteCount)
-
-                Result = PlainText
+                Result = System.Text.Encoding.UTF8.GetString(PlainTextBytes, 0, ByteCount)
             Catch ex As Exception
                 Result = String.Empty
             End Try
